@@ -41,4 +41,22 @@ Partial Class MainForm
     Friend WithEvents ChannelCheckBox As CheckBox
     Private WithEvents MySubclass As MessageWindow
 
+    Private Sub InitializeComponent()
+        Me.CheckButton = New Button()
+        Me.SubmitButton = New Button()
+        Me.SuspendLayout()
+        Me.CheckButton.Location = New Point(12, 12)
+        Me.CheckButton.Name = "CheckButton"
+        Me.CheckButton.Text = "Check"
+        Me.SubmitButton.Location = New Point(93, 12)
+        Me.SubmitButton.Name = "SubmitButton"
+        Me.SubmitButton.Text = "Submit"
+        Me.ClientSize = New Size(180, 47)
+        Me.Controls.Add(Me.CheckButton)
+        Me.Controls.Add(Me.SubmitButton)
+        Me.Name = "MainForm"
+        Me.Text = "App"
+        Me.ResumeLayout(False)
+    End Sub
+
 End Class

@@ -1,0 +1,7 @@
+Module Program
+
+    Sub Main()
+        Application.Run(New MainForm())
+    End Sub
+
+End Module
