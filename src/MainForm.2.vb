@@ -1,7 +1,7 @@
 Partial Public NotInheritable Class MainForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub FetchPageData()
+    Private Sub FetchPageData() Handles CheckButton.Click
 
         Dim nextStart As Integer
         Dim itemId As String
