@@ -99,7 +99,7 @@ Partial Public NotInheritable Class MainForm
 
     End Sub
 
-    Private Sub InitializeSession()
+    Private Sub InitializeSession() Handles SubmitButton.Click
 
         Dim pos, payType As Integer
         Dim response As String

@@ -2,8 +2,7 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub StartShowsCheckAndSubmitOn()
-        Using form As New MainForm()
-            form.Show()
+        Using form As MainForm = ShowForm()
             Assert.True(form.Controls("CheckButton").Enabled)
             Assert.True(form.Controls("SubmitButton").Enabled)
         End Using
@@ -13,7 +12,9 @@ Public Class MainFormTests
     Public Sub CheckKeepsTokenOfFirstItemInStock()
         Dim shop As Shop.ShopServer = StartShop("7:0", "8:5")
         Try
-            Click(Function(form) form.CheckButton)
+            Using form As MainForm = ShowForm()
+                form.CheckButton.PerformClick()
+            End Using
             Assert.Equal(shop.Tokens(8), AppSettings.TokenValue)
             Dim links As List(Of String) = shop.Log.Where(Function(line) line.StartsWith("s1871 /s5194")).ToList()
             Assert.Equal(2, links.Count)
@@ -29,10 +30,65 @@ Public Class MainFormTests
         Dim shop As Shop.ShopServer = StartShop("7:0", "8:0")
         Try
             AppSettings.TokenValue = "before"
-            Click(Function(form) form.CheckButton)
+            Using form As MainForm = ShowForm()
+                form.CheckButton.PerformClick()
+            End Using
             Assert.Equal("before", AppSettings.TokenValue)
             Assert.Equal(2, shop.Log.Where(Function(line) line.StartsWith("s1871 /s5194")).Count())
             Assert.DoesNotContain(shop.Log, Function(line) line.StartsWith("s1871 /s5355"))
+        Finally
+            shop.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SubmitPlacesAndSubmitsTheOrder()
+        Dim shop As Shop.ShopServer = StartShop("7:0", "8:5")
+        Try
+            Using form As MainForm = ShowForm()
+                Submit(form, 3, 1)
+                Assert.False(form.CheckButton.Enabled)
+                Assert.False(form.SubmitButton.Enabled)
+            End Using
+            Dim order As Shop.Order = Assert.Single(shop.Orders)
+            Assert.True(order.Submitted)
+            Assert.Equal(3, order.Lines(8))
+            Assert.Equal(1, order.Lines.Count)
+            Assert.Equal("5", order.Address)
+            Assert.Equal(1, order.PayType)
+            Assert.Equal(2, shop.Stock(8))
+        Finally
+            shop.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SubmitOfOneSetsNoQuantityAndPaysByType4()
+        Dim shop As Shop.ShopServer = StartShop("8:5")
+        Try
+            Using form As MainForm = ShowForm()
+                Submit(form, 1, 0)
+            End Using
+            Dim order As Shop.Order = Assert.Single(shop.Orders)
+            Assert.Equal(1, order.Lines(8))
+            Assert.Equal(4, order.PayType)
+            Assert.DoesNotContain(shop.Log, Function(line) line.StartsWith("s1443 /s5930"))
+        Finally
+            shop.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SubmitBeyondStockRecordsNoOrder()
+        Dim shop As Shop.ShopServer = StartShop("8:2")
+        Try
+            Using form As MainForm = ShowForm()
+                Submit(form, 3, 1)
+            End Using
+            Assert.Equal(3, shop.Carts("?cart=1")(8))
+            Assert.Empty(shop.Orders)
+            Assert.Equal(2, shop.Stock(8))
+            Assert.DoesNotContain(shop.Log, Function(line) line.StartsWith("s1871 /s6563"))
         Finally
             shop.Stop()
         End Try
@@ -48,12 +104,21 @@ Public Class MainFormTests
         Return New Shop.ShopServer(port, catalogue)
     End Function
 
-    ''' <summary>Clicks one button of a MainForm made and shown as Sub Main does.</summary>
-    Private Shared Sub Click(ByVal button As Func(Of MainForm, Button))
-        Using form As New MainForm()
-            form.Show()
-            button(form).PerformClick()
-        End Using
+    ''' <summary>A MainForm made and shown as Sub Main does.</summary>
+    Private Shared Function ShowForm() As MainForm
+        ShowForm = New MainForm()
+        ShowForm.Show()
+    End Function
+
+    ''' <summary>Clicks Submit to order item 8 to address 5, with the start time 30 s ahead.</summary>
+    Private Shared Sub Submit(ByVal form As MainForm, ByVal quantity As Integer, ByVal paymentMode As Integer)
+        AppSettings.AccountId = "8"
+        AppSettings.SelectedId = "5"
+        AppSettings.UrlSuffix = "?cart=1"
+        AppSettings.Quantity = quantity
+        AppSettings.PaymentMode = paymentMode
+        AppSettings.ScreenWidth = Now.AddSeconds(30)
+        form.SubmitButton.PerformClick()
     End Sub
 
 End Class

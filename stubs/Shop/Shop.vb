@@ -77,6 +77,8 @@ Public Class ShopServer
         Dim item As Integer
         Dim token As String
         Dim found As Match
+        Dim cart As Dictionary(Of Integer, Integer)
+        Dim order As Order
 
         If request = "s1871 /s1878" Then
             did = "home page"
@@ -104,7 +106,63 @@ Public Class ShopServer
             did = "order page of item " & item & ", token " & token
             Return "s5384s4819s5453" & token & "s5082"
         End If
+        If request = "s1871 /s5460" OrElse request = "s1871 /s5531" OrElse request = "s1871 /s6024" Then
+            cart = CartOf(query)
+            did = "cart " & query & ", " & cart.Count & " lines"
+            Return String.Concat(cart.Select(Function(line) "s5082s5606" & line.Key & "s5082"))
+        End If
+        found = Regex.Match(request, "^s1871 /s5760(\d+)s5839$")
+        If found.Success AndAlso Stock.ContainsKey(CInt(found.Groups(1).Value)) Then
+            item = CInt(found.Groups(1).Value)
+            cart = CartOf(query)
+            cart(item) = If(cart.ContainsKey(item), cart(item), 0) + 1
+            did = "added one of item " & item & " to cart " & query
+            Return ""
+        End If
+        found = Regex.Match(request & " " & body, "^s1443 /s5930 s6009(\d+)s5731(\d+)$")
+        If found.Success AndAlso CartOf(query).ContainsKey(CInt(found.Groups(1).Value)) Then
+            item = CInt(found.Groups(1).Value)
+            CartOf(query)(item) = CInt(found.Groups(2).Value)
+            did = "set the quantity of item " & item & " in cart " & query & " to " & CartOf(query)(item)
+            Return ""
+        End If
+        found = Regex.Match(request & " " & body, "^s1443 /s6475 s6135(.*)s6156(\d+)s6199$")
+        If found.Success Then
+            cart = CartOf(query)
+            If cart.Count = 0 OrElse cart.Any(Function(line) Stock(line.Key) < line.Value) Then
+                did = "refused the order of cart " & query
+                Return "s5082"
+            End If
+            order = New Order()
+            order.Address = found.Groups(1).Value
+            order.PayType = CInt(found.Groups(2).Value)
+            For Each line As KeyValuePair(Of Integer, Integer) In cart
+                Stock(line.Key) -= line.Value
+                order.Lines.Add(line.Key, line.Value)
+            Next
+            cart.Clear()
+            Orders.Add(order)
+            Print("order " & Orders.Count & " recorded: " & order.ToString())
+            did = "placed order " & Orders.Count & " from cart " & query
+            Return "s5082s6552" & Orders.Count & "s6594s5082"
+        End If
+        found = Regex.Match(request, "^s1871 /s65635082s6552(\d+)s4819$")
+        If found.Success AndAlso CInt(found.Groups(1).Value) >= 1 AndAlso CInt(found.Groups(1).Value) <= Orders.Count Then
+            order = Orders(CInt(found.Groups(1).Value) - 1)
+            order.Submitted = True
+            Print("order " & found.Groups(1).Value & " submitted: " & order.ToString())
+            did = "submitted order " & found.Groups(1).Value
+            Return ""
+        End If
         Return Nothing
+    End Function
+
+    ''' <summary>The cart named by a query string, opened empty when new.</summary>
+    Private Function CartOf(ByVal query As String) As Dictionary(Of Integer, Integer)
+        If Not Carts.ContainsKey(query) Then
+            Carts(query) = New Dictionary(Of Integer, Integer)
+        End If
+        Return Carts(query)
     End Function
 
 End Class
@@ -114,4 +172,8 @@ Public Class Order
     Public Address As String
     Public PayType As Integer
     Public Submitted As Boolean
+
+    Public Overrides Function ToString() As String
+        Return String.Join(", ", Lines.Select(Function(line) line.Value & " x item " & line.Key)) & ", address " & Address & ", pay type " & PayType
+    End Function
 End Class
