@@ -122,8 +122,9 @@ Public Class ShopServer
         found = Regex.Match(request & " " & body, "^s1443 /s5930 s6009(\d+)s5731(\d+)$")
         If found.Success AndAlso CartOf(query).ContainsKey(CInt(found.Groups(1).Value)) Then
             item = CInt(found.Groups(1).Value)
-            CartOf(query)(item) = CInt(found.Groups(2).Value)
-            did = "set the quantity of item " & item & " in cart " & query & " to " & CartOf(query)(item)
+            cart = CartOf(query)
+            cart(item) = CInt(found.Groups(2).Value)
+            did = "set the quantity of item " & item & " in cart " & query & " to " & cart(item)
             Return ""
         End If
         found = Regex.Match(request & " " & body, "^s1443 /s6475 s6135(.*)s6156(\d+)s6199$")
