@@ -18,17 +18,20 @@ Partial Public NotInheritable Class MainForm
         Dim index As Integer
 
         ' The first request has no referrer; the page address for the later requests is cut from
-        ' its response.
+        ' its response, and a response without it ends the sub.
         response = AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(1878), ResourceStrings.GetString(1871), Nothing, True, False, -1, 0, "", False, "", False)
         pos = InStr(1, response, ResourceStrings.GetString(5008), CompareMethod.Binary)
         If pos > 0 Then
             pos = InStr(pos, response, ResourceStrings.GetString(5035), CompareMethod.Binary)
             ' The address runs from the second marker up to the next delimiter, and the delimiter
             ' itself is left out.
-            endPos = InStr(pos, response, ResourceStrings.GetString(5082), CompareMethod.Binary)
+            If pos > 0 Then endPos = InStr(pos, response, ResourceStrings.GetString(5082), CompareMethod.Binary)
             If endPos > 0 Then
                 pageUrl = Mid(response, pos, endPos - pos)
             End If
+        End If
+        If pageUrl = "" Then
+            Exit Sub
         End If
 
         response = AppSettings.Client.SendHttpRequest(pageUrl, ResourceStrings.GetString(1871), Nothing, True, False, -1, 0, "", False, "", False)
@@ -84,6 +87,7 @@ Partial Public NotInheritable Class MainForm
                 formText = Mid(response, formStart, formEnd - formStart)
                 ' The form text is split into fields, and the first field that contains the token
                 ' marker is kept.
+                AppSettings.TokenValue = ""
                 fields = Split(formText, ResourceStrings.GetString(4819), -1, CompareMethod.Binary)
                 For index = 0 To UBound(fields)
                     If InStr(1, fields(index), ResourceStrings.GetString(5453), CompareMethod.Binary) > 0 Then
@@ -92,7 +96,7 @@ Partial Public NotInheritable Class MainForm
                     End If
                 Next
                 ' Stripping the marker leaves only the token value. If no field matched,
-                ' TokenValue keeps whatever it held before this call.
+                ' TokenValue is left empty.
                 AppSettings.TokenValue = Replace(AppSettings.TokenValue, ResourceStrings.GetString(5453), "", 1, -1, CompareMethod.Binary)
             End If
         End If

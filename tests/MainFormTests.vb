@@ -42,6 +42,20 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub CheckStopsWhenTheHomePageLacksTheListingLink()
+        Dim shop As Shop.ShopServer = StartShop("8:5")
+        Try
+            shop.HomePage = "s5008"
+            Using form As MainForm = ShowForm()
+                form.CheckButton.PerformClick()
+            End Using
+            Assert.Equal(1, shop.Log.Count)
+        Finally
+            shop.Stop()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SubmitPlacesAndSubmitsTheOrder()
         Dim shop As Shop.ShopServer = StartShop("7:0", "8:5")
         Try

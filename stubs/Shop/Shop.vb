@@ -13,6 +13,7 @@ Public Class ShopServer
     Public ReadOnly Carts As New Dictionary(Of String, Dictionary(Of Integer, Integer))
     Public ReadOnly Orders As New List(Of Order)
     Public ReadOnly Log As New List(Of String)
+    Public HomePage As String = "s5008s5035s5082"
     Private ReadOnly _listener As New HttpListener()
 
     Public Shared Sub Main(ByVal args() As String)
@@ -82,7 +83,7 @@ Public Class ShopServer
 
         If request = "s1871 /s1878" Then
             did = "home page"
-            Return "s5008s5035s5082"
+            Return HomePage
         End If
         If request = "s1871 /s5035" Then
             did = "listing"
