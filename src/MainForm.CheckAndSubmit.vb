@@ -103,7 +103,7 @@ Partial Public NotInheritable Class MainForm
 
     End Sub
 
-    Private Sub InitializeSession() Handles SubmitButton.Click
+    Private Sub SubmitOrder() Handles SubmitButton.Click
 
         Dim pos, payType As Integer
         Dim response As String
