@@ -11,7 +11,7 @@ Module AppSettings
     Public Quantity As Integer = CInt(ConfigurationManager.AppSettings("Quantity"))
     Public PaymentMode As Integer = CInt(ConfigurationManager.AppSettings("PaymentMode"))
     ' The file holds a time of day, taken as today's.
-    Public ScreenWidth As Date = If(ConfigurationManager.AppSettings("ScreenWidth") Is Nothing, Nothing, Date.Today.Add(CDate(ConfigurationManager.AppSettings("ScreenWidth")).TimeOfDay))
+    Public StartTime As Date = If(ConfigurationManager.AppSettings("StartTime") Is Nothing, Nothing, Date.Today.Add(CDate(ConfigurationManager.AppSettings("StartTime")).TimeOfDay))
 
     Public TokenValue As String
     Public OrderData As String

@@ -172,7 +172,7 @@ Partial Public NotInheritable Class MainForm
         ' DateDiff counts whole seconds. For a target 30 s ahead, the result is CurrentTicks +
         ' 30000. CInt throws when the sum goes beyond the Integer range, which a gap of about 24.8
         ' days is enough to cause.
-        _remainingSeconds = AppSettings.CurrentTicks() + CInt(DateDiff(DateInterval.Second, Now, AppSettings.ScreenWidth) * 1000)
+        _startTicks = AppSettings.CurrentTicks() + CInt(DateDiff(DateInterval.Second, Now, AppSettings.StartTime) * 1000)
         _firstText = ResourceStrings.GetString(6605)
         ' Nothing in this code turns either button back on after this point.
         CheckButton.Enabled = False

@@ -39,7 +39,7 @@ Partial Public NotInheritable Class MainForm
     ''' This state is shared by the form's handlers and is not set anywhere here. Each field
     ''' therefore starts at 0, False or Nothing until a handler assigns it.
     ''' </summary>
-    Private _remainingSeconds As Integer
+    Private _startTicks As Integer
     Private _currentTicks As Integer
     Private _elapsedTicks As Integer
     Private _firstText As String

@@ -131,7 +131,7 @@ Public Class MainFormTests
         AppSettings.UrlSuffix = "?cart=1"
         AppSettings.Quantity = quantity
         AppSettings.PaymentMode = paymentMode
-        AppSettings.ScreenWidth = Now.AddSeconds(30)
+        AppSettings.StartTime = Now.AddSeconds(30)
         form.SubmitButton.PerformClick()
     End Sub
 
