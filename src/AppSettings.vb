@@ -5,8 +5,8 @@
 Module AppSettings
 
     Public ServerUrl As String = ConfigurationManager.AppSettings("ServerUrl")
-    Public AccountId As String = ConfigurationManager.AppSettings("AccountId")
-    Public SelectedId As String = ConfigurationManager.AppSettings("SelectedId")
+    Public OrderItemId As String = ConfigurationManager.AppSettings("OrderItemId")
+    Public AddressId As String = ConfigurationManager.AppSettings("AddressId")
     Public UrlSuffix As String = ConfigurationManager.AppSettings("UrlSuffix")
     Public Quantity As Integer = CInt(ConfigurationManager.AppSettings("Quantity"))
     Public PaymentMode As Integer = CInt(ConfigurationManager.AppSettings("PaymentMode"))

@@ -139,11 +139,11 @@ Partial Public NotInheritable Class MainForm
             Loop While matchPos <> 0
         End If
 
-        AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(5760) & AppSettings.AccountId & ResourceStrings.GetString(5839) & AppSettings.UrlSuffix, ResourceStrings.GetString(1871), Nothing, True, False, -1, 0, "", False, "", False)
+        AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(5760) & AppSettings.OrderItemId & ResourceStrings.GetString(5839) & AppSettings.UrlSuffix, ResourceStrings.GetString(1871), Nothing, True, False, -1, 0, "", False, "", False)
         ' A quantity of 1 or less sends no update request, so the server keeps its default
         ' quantity.
         If AppSettings.Quantity > 1 Then
-            AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(5930) & AppSettings.UrlSuffix, ResourceStrings.GetString(1443), ResourceStrings.GetString(6009) & AppSettings.AccountId & ResourceStrings.GetString(5731) & CStr(AppSettings.Quantity), True, False, -1, 0, "", False, "", False)
+            AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(5930) & AppSettings.UrlSuffix, ResourceStrings.GetString(1443), ResourceStrings.GetString(6009) & AppSettings.OrderItemId & ResourceStrings.GetString(5731) & CStr(AppSettings.Quantity), True, False, -1, 0, "", False, "", False)
         End If
         AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(6024) & AppSettings.UrlSuffix, ResourceStrings.GetString(1871), Nothing, True, False, -1, 0, "", False, "", False)
 
@@ -155,7 +155,7 @@ Partial Public NotInheritable Class MainForm
         End If
         ' OrderData is stored on AppSettings as well as posted here, so the same body stays
         ' available after this sub returns.
-        AppSettings.OrderData = ResourceStrings.GetString(6135) & AppSettings.SelectedId & ResourceStrings.GetString(6156) & CStr(payType) & ResourceStrings.GetString(6199)
+        AppSettings.OrderData = ResourceStrings.GetString(6135) & AppSettings.AddressId & ResourceStrings.GetString(6156) & CStr(payType) & ResourceStrings.GetString(6199)
         response = AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(6475) & AppSettings.UrlSuffix, ResourceStrings.GetString(1443), AppSettings.OrderData, True, False, -1, 0, "", False, "", False)
         pos = InStr(1, response, ResourceStrings.GetString(6552), CompareMethod.Binary)
         If pos > 0 Then

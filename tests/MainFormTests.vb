@@ -126,8 +126,8 @@ Public Class MainFormTests
 
     ''' <summary>Clicks Submit to order item 8 to address 5, with the start time 30 s ahead.</summary>
     Private Shared Sub Submit(ByVal form As MainForm, ByVal quantity As Integer, ByVal paymentMode As Integer)
-        AppSettings.AccountId = "8"
-        AppSettings.SelectedId = "5"
+        AppSettings.OrderItemId = "8"
+        AppSettings.AddressId = "5"
         AppSettings.UrlSuffix = "?cart=1"
         AppSettings.Quantity = quantity
         AppSettings.PaymentMode = paymentMode
