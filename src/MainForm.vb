@@ -65,7 +65,7 @@ Partial Public NotInheritable Class MainForm
         ' yet, so MessageWindow always receives a valid handle.
         MySubclass = New MessageWindow(Me.Handle)
         MySubclass.HandlingEnabled = True
-        Dim state As Integer = AppState.GetState(1)
+        AppState.GetState(1)
     End Sub
 
     'Form 重写 Dispose，以清理组件列表。
