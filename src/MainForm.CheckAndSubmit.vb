@@ -69,7 +69,7 @@ Partial Public NotInheritable Class MainForm
             End If
             ' The timestamp is appended to the item request, which is sent with the listing page
             ' as its referrer.
-            response = AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(5194) & itemId & ResourceStrings.GetString(5291) & CStr(AppSettings.GetTimeStamp()), ResourceStrings.GetString(1871), Nothing, True, False, -1, 0, pageUrl, False, "", False)
+            response = AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(5194) & itemId & ResourceStrings.GetString(5291) & AppSettings.GetTimeStamp(), ResourceStrings.GetString(1871), Nothing, True, False, -1, 0, pageUrl, False, "", False)
             linkUrl = AppSettings.ExtractTag(response, ResourceStrings.GetString(5348), True)
             If InStr(1, linkUrl, ResourceStrings.GetString(5355), CompareMethod.Binary) <> 0 Then
                 Exit Do
@@ -127,7 +127,7 @@ Partial Public NotInheritable Class MainForm
                     itemNumber = CInt(Mid(response, numStart, numEnd - numStart))
                     ' One request is sent per item number found, and each builds two parameters
                     ' from that number.
-                    AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(5633) & AppSettings.BuildParam(CStr(itemNumber), ResourceStrings.GetString(5718)) & ResourceStrings.GetString(5731) & AppSettings.BuildParam(CStr(itemNumber), ResourceStrings.GetString(5742)) & ResourceStrings.GetString(5749) & AppSettings.UrlSuffix, ResourceStrings.GetString(1871), Nothing, True, False, -1, 0, "", False, "", False)
+                    AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(5633) & AppSettings.BuildParam(itemNumber, ResourceStrings.GetString(5718)) & ResourceStrings.GetString(5731) & AppSettings.BuildParam(itemNumber, ResourceStrings.GetString(5742)) & ResourceStrings.GetString(5749) & AppSettings.UrlSuffix, ResourceStrings.GetString(1871), Nothing, True, False, -1, 0, "", False, "", False)
                 End If
                 ' The next match is searched for after numEnd. A numEnd of 0 ends the loop, which
                 ' avoids restarting the search at the beginning.
@@ -143,7 +143,7 @@ Partial Public NotInheritable Class MainForm
         ' A quantity of 1 or less sends no update request, so the server keeps its default
         ' quantity.
         If AppSettings.Quantity > 1 Then
-            AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(5930) & AppSettings.UrlSuffix, ResourceStrings.GetString(1443), ResourceStrings.GetString(6009) & AppSettings.OrderItemId & ResourceStrings.GetString(5731) & CStr(AppSettings.Quantity), True, False, -1, 0, "", False, "", False)
+            AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(5930) & AppSettings.UrlSuffix, ResourceStrings.GetString(1443), ResourceStrings.GetString(6009) & AppSettings.OrderItemId & ResourceStrings.GetString(5731) & AppSettings.Quantity, True, False, -1, 0, "", False, "", False)
         End If
         AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(6024) & AppSettings.UrlSuffix, ResourceStrings.GetString(1871), Nothing, True, False, -1, 0, "", False, "", False)
 
@@ -155,7 +155,7 @@ Partial Public NotInheritable Class MainForm
         End If
         ' OrderData is stored on AppSettings as well as posted here, so the same body stays
         ' available after this sub returns.
-        AppSettings.OrderData = ResourceStrings.GetString(6135) & AppSettings.AddressId & ResourceStrings.GetString(6156) & CStr(payType) & ResourceStrings.GetString(6199)
+        AppSettings.OrderData = ResourceStrings.GetString(6135) & AppSettings.AddressId & ResourceStrings.GetString(6156) & payType & ResourceStrings.GetString(6199)
         response = AppSettings.Client.SendHttpRequest(ResourceStrings.GetString(6475) & AppSettings.UrlSuffix, ResourceStrings.GetString(1443), AppSettings.OrderData, True, False, -1, 0, "", False, "", False)
         pos = InStr(1, response, ResourceStrings.GetString(6552), CompareMethod.Binary)
         If pos > 0 Then

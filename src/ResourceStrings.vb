@@ -6,7 +6,7 @@
 Module ResourceStrings
 
     Public Function GetString(ByVal id As Integer) As String
-        Return "s" & CStr(id)
+        Return "s" & id
     End Function
 
 End Module
