@@ -7,7 +7,7 @@ Partial Public NotInheritable Class MainForm
         Dim itemId As String
         Dim pageUrl As String
         Dim searchStart, pos As Integer
-        Dim response, firstResponse As String
+        Dim response, listingPage As String
         Dim endPos As Integer
         Dim parts() As String
         Dim linkEnd, formStart As Integer
@@ -35,14 +35,14 @@ Partial Public NotInheritable Class MainForm
         End If
 
         response = AppSettings.Client.SendHttpRequest(pageUrl, ResourceStrings.GetString(1871), Nothing, True, False, -1, 0, "", False, "", False)
-        firstResponse = response
+        listingPage = response
         searchStart = 1
         ' Each pass tests one item link in the listing, moving forward through the page until an
         ' item's response has a link containing the wanted marker.
         Do
             ' response is overwritten by each item request, so every pass restores the saved
             ' listing before searching it.
-            response = firstResponse
+            response = listingPage
             ' nextStart stays 0 when the previous pass found no link, so a pass that finds nothing
             ' ends the whole sub with no token fetched.
             If searchStart = 0 Then
